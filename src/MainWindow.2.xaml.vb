@@ -316,6 +316,18 @@ Class MainWindow
             WProperties.ShowDialog()
             checkExit = False
 
+        ElseIf M = "miTestEncoder" Then
+            If TEncoder Is Nothing Then TEncoder = New TestEncoder With {.Owner = Me}
+            TEncoder.Show()
+        ElseIf M = "miGroupPaging" Then
+            If GPaging Is Nothing Then GPaging = New GroupPaging With {.Owner = Me}
+            GPaging.Show()
+        ElseIf M = "miTune" Then
+            If WTune Is Nothing Then WTune = New Tune With {.Owner = Me}
+            WTune.Show()
+        ElseIf M = "miAbout" Then
+            If Splash Is Nothing Then Splash = New About With {.Owner = Me}
+            Splash.Show()
         Else
             MsgBox("Improper Response")
         End If

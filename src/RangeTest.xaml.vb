@@ -22,7 +22,11 @@ Partial Public Class RangeTest
     Dim Time_Buffer As Int32
     Dim Msg_Buffer As Int32 = 1
 
-    Dim TestWindow As MainWindow
+    ''' <summary>
+    ''' The owner, MainWindow or TestEncoder, late bound: pages go by its CProtocol and are logged
+    ''' to its lbPort_Log.
+    ''' </summary>
+    Dim TestWindow As Object
 
     Private Sub Window_Loaded(ByVal sender As Object, ByVal e As RoutedEventArgs)
         tbRange_PIN.Focus()
