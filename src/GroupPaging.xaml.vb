@@ -771,7 +771,6 @@ Public Class GroupPaging
         Dim bdr As Border = CType(LogicalTreeHelper.FindLogicalNode(grd, "Row" & Row & "Col" & Col), Windows.Controls.Border)
         Dim Result As String = ""
         Dim MaxLen As Integer = 4
-        Dim Groups(,) As String = CType(Global_Variables.Groups, String(,))
         bGrpEdited = True
         For Each c As Char In txt.Text
             ' Keeps only ASCII digits 0 to 9 and at most the first four. Example: "12a345" becomes
@@ -787,14 +786,6 @@ Public Class GroupPaging
         If Len(txt.Text) > 0 Then
             txt.Select(Len(txt.Text - 1), 0)
         End If
-        Select Case Col
-            Case "2"
-                Groups(Row - 1, 5) = Result
-            Case "3"
-                Groups(Row - 1, 6) = Result
-            Case "5"
-                Groups(Row - 1, 1) = Result
-        End Select
     End Sub
 
     Private Sub Grid_MouseDown(sender As Object, e As MouseButtonEventArgs)

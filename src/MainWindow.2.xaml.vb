@@ -79,6 +79,7 @@ Class MainWindow
         Update_COM_Port()
         'Add Elapsed event handler for Stoptime    
         AddHandler stoptime.Elapsed, AddressOf Stoppingtime
+        AddHandler BW.DoWork, AddressOf BW_DoWork
         ' Update_COM_Port has just run, so Current_Port is set only when serial mode is active and
         ' a port name was found.
         If Current_Port IsNot Nothing Then
@@ -102,6 +103,15 @@ Class MainWindow
             lbSaved_Messages.Items.Add(Tmp_Msg)
         Next
 
+    End Sub
+
+    ''' <summary>
+    ''' Asks the encoder on the newly opened serial port for its version and port.
+    ''' </summary>
+    Private Sub BW_DoWork(sender As Object, e As DoWorkEventArgs)
+        TX_ATI()
+        SVersion = GetVersion(RXstring)
+        ConnectedPort = GetPort(RXstring)
     End Sub
 
     Private Sub MIRangeTest_Click(sender As Object, e As RoutedEventArgs)

@@ -197,9 +197,9 @@ Partial Public Class Tune
             ' Rounds the gain to one decimal. CDbl throws if tbGain is empty or not numeric.
             I2 = Format(CDbl(tbGain.Text), "#.#")
 
-            ' Pads the bare forms Format can return, e.g. "-.5" to "-0.5", ".5" to "0.5" and "3."
-            ' to "3.0".
-            If I2 = "." Then
+            ' Pads the bare forms Format can return, e.g. "" for zero to "0.0", "-.5" to "-0.5", ".5"
+            ' to "0.5" and "3." to "3.0".
+            If I2 = "." Or I2 = "" Then
                 I2 = "0.0"
             ElseIf Strings.Left(I2, 2) = "-." Then
                 I2 = Mid(I2, 2, Len(I2) - 1)

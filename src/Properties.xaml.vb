@@ -51,7 +51,7 @@ Partial Public Class Properties
 
     ''' <summary>
     ''' Assumes a baud and a parity entry are selected. COM_Parity is a parity letter followed by a
-    ''' data-bit digit, for example "E7".
+    ''' data-bit digit and a stop-bit digit, for example "E71".
     ''' </summary>
     Private Sub BOK_Click(ByVal sender As Object, ByVal e As RoutedEventArgs)
         My.Settings.COM_Baud = cbCOM_Baud_Rate.Items.Item(cbCOM_Baud_Rate.SelectedIndex).Content
@@ -75,7 +75,7 @@ Partial Public Class Properties
             If Current_Port IsNot Nothing Then
                 tCOM_Port = cbCOM_Port.Items.Item(cbCOM_Port.SelectedIndex).Content
                 ' Rebuilds only if name, baud, parity or data bits differ. Character 1 of
-                ' COM_Parity is the data bits, so "N8" gives 8.
+                ' COM_Parity is the data bits, so "N81" gives 8.
                 If _
                 tCOM_Port <> Current_Port.PortName _
                 OrElse My.Settings.COM_Baud <> Current_Port.BaudRate _
