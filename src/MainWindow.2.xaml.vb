@@ -327,20 +327,25 @@ Class MainWindow
             checkExit = False
 
         ElseIf M = "miTestEncoder" Then
-            If TEncoder Is Nothing Then TEncoder = New TestEncoder With {.Owner = Me}
-            TEncoder.Show()
+            Show_Window(TEncoder)
         ElseIf M = "miGroupPaging" Then
-            If GPaging Is Nothing Then GPaging = New GroupPaging With {.Owner = Me}
-            GPaging.Show()
+            Show_Window(GPaging)
         ElseIf M = "miTune" Then
-            If WTune Is Nothing Then WTune = New Tune With {.Owner = Me}
-            WTune.Show()
+            Show_Window(WTune)
         ElseIf M = "miAbout" Then
-            If Splash Is Nothing Then Splash = New About With {.Owner = Me}
-            Splash.Show()
+            Show_Window(Splash)
         Else
             MsgBox("Improper Response")
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Creates the window on first use, owned by this one, and shows the same instance after that;
+    ''' each window hides itself when closed.
+    ''' </summary>
+    Private Sub Show_Window(Of T As {Window, New})(ByRef Win As T)
+        If Win Is Nothing Then Win = New T With {.Owner = Me}
+        Win.Show()
     End Sub
 
     Private Sub OpenPort_Click(sender As Object, e As RoutedEventArgs)
