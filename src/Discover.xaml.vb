@@ -54,9 +54,9 @@ Partial Public Class Discover
 
         While Not Read_Timer.CancellationPending
             Try
-                ' Receive blocks on the current client and overwrites ipe with the sender. Any
-                ' failure, including a short reply that makes Right$ throw, is swallowed and
-                ' reading resumes. Cancellation is only seen after a receive returns.
+                ' Receive waits up to a second on the current client and overwrites ipe with the
+                ' sender. Any failure, including that timeout and a short reply that makes Right$
+                ' throw, is swallowed and reading resumes on the client listindex names then.
                 Str1 = System.Text.Encoding.ASCII.GetString(UDP_Client_List(listindex).Receive(ipe))
                 Str1 = GetPrintString(Str1)
                 index = InStr(Str1, "<CR><LF>")
