@@ -617,10 +617,10 @@ Public Class GroupPaging
             txt.Background = System.Windows.Media.Brushes.White
             If suppressTextBoxTextChanged = False Then
                 bGrpEdited = True
-                ' Numeric text longer than four characters, and any non-numeric text outside the
-                ' Reference row, is rewritten by SuppressTextBoxUpdate to at most four digits.
+                ' Outside the Reference row, numeric text longer than four characters and any
+                ' non-numeric text are rewritten by SuppressTextBoxUpdate to at most four digits.
                 If IsNumeric(txt.Text) = True Then
-                    If Len(txt.Text) > 4 Then
+                    If Len(txt.Text) > 4 And namesubstring <> "1" Then
                         SuppressTextBoxUpdate(namesubstring, colsubstring, sender)
                     Else
                         Select Case namesubstring
@@ -640,8 +640,8 @@ Public Class GroupPaging
                             Case "4" ' Pager ID 1
                                 Groups(colsubstring - 1, 8) = txt.Text
                                 bPgrIdComplete = True
-                                ' Each pager row checks the box in the row directly above it to
-                                ' decide whether bGrpIdComplete is set.
+                                ' Each pager row checks the Group ID box in row 3 to decide whether
+                                ' bGrpIdComplete is set.
                                 If CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow" + (Int(namesubstring) - 1).ToString & _
                                              "Col" + colsubstring), TextBox).Text <> "" Then
                                     bGrpIdComplete = True
@@ -649,103 +649,107 @@ Public Class GroupPaging
                             Case "5" ' Pager ID 2
                                 Groups(colsubstring - 1, 9) = txt.Text
                                 bPgrIdComplete = True
-                                If CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow" + (Int(namesubstring) - 1).ToString & _
+                                If CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow3" & _
                                              "Col" + colsubstring), TextBox).Text <> "" Then
                                     bGrpIdComplete = True
                                 End If
                             Case "6" ' Pager ID 3
                                 Groups(colsubstring - 1, 10) = txt.Text
                                 bPgrIdComplete = True
-                                If CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow" + (Int(namesubstring) - 1).ToString & _
+                                If CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow3" & _
                                              "Col" + colsubstring), TextBox).Text <> "" Then
                                     bGrpIdComplete = True
                                 End If
                             Case "7" ' Pager ID 4
                                 Groups(colsubstring - 1, 11) = txt.Text
                                 bPgrIdComplete = True
-                                If CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow" + (Int(namesubstring) - 1).ToString & _
+                                If CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow3" & _
                                              "Col" + colsubstring), TextBox).Text <> "" Then
                                     bGrpIdComplete = True
                                 End If
                             Case "8" ' Pager ID 5
                                 Groups(colsubstring - 1, 12) = txt.Text
                                 bPgrIdComplete = True
-                                If CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow" + (Int(namesubstring) - 1).ToString & _
+                                If CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow3" & _
                                              "Col" + colsubstring), TextBox).Text <> "" Then
                                     bGrpIdComplete = True
                                 End If
                             Case "9" ' Pager ID 6
                                 Groups(colsubstring - 1, 13) = txt.Text
                                 bPgrIdComplete = True
-                                If CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow" + (Int(namesubstring) - 1).ToString & _
+                                If CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow3" & _
                                              "Col" + colsubstring), TextBox).Text <> "" Then
                                     bGrpIdComplete = True
                                 End If
                             Case "10" ' Pager ID 7
                                 Groups(colsubstring - 1, 14) = txt.Text
                                 bPgrIdComplete = True
-                                If CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow" + (Int(namesubstring) - 1).ToString & _
+                                If CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow3" & _
                                              "Col" + colsubstring), TextBox).Text <> "" Then
                                     bGrpIdComplete = True
                                 End If
                             Case "11" ' Pager ID 8
                                 Groups(colsubstring - 1, 15) = txt.Text
                                 bPgrIdComplete = True
-                                If CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow" + (Int(namesubstring) - 1).ToString & _
+                                If CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow3" & _
                                              "Col" + colsubstring), TextBox).Text <> "" Then
                                     bGrpIdComplete = True
                                 End If
                             Case "12" ' Pager ID 9
                                 Groups(colsubstring - 1, 16) = txt.Text
                                 bPgrIdComplete = True
-                                If CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow" + (Int(namesubstring) - 1).ToString & _
+                                If CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow3" & _
                                              "Col" + colsubstring), TextBox).Text <> "" Then
                                     bGrpIdComplete = True
                                 End If
                             Case "13" ' Pager ID 10
                                 Groups(colsubstring - 1, 17) = txt.Text
                                 bPgrIdComplete = True
-                                If CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow" + (Int(namesubstring) - 1).ToString & _
+                                If CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow3" & _
                                              "Col" + colsubstring), TextBox).Text <> "" Then
                                     bGrpIdComplete = True
                                 End If
                             Case "14" ' Pager ID 11
                                 Groups(colsubstring - 1, 18) = txt.Text
                                 bPgrIdComplete = True
-                                If CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow" + (Int(namesubstring) - 1).ToString & _
+                                If CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow3" & _
                                              "Col" + colsubstring), TextBox).Text <> "" Then
                                     bGrpIdComplete = True
                                 End If
                             Case "15" ' Pager ID 12
                                 Groups(colsubstring - 1, 19) = txt.Text
                                 bPgrIdComplete = True
-                                If CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow" + (Int(namesubstring) - 1).ToString & _
+                                If CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow3" & _
                                              "Col" + colsubstring), TextBox).Text <> "" Then
                                     bGrpIdComplete = True
                                 End If
                             Case "16" ' Pager ID 13
                                 Groups(colsubstring - 1, 20) = txt.Text
                                 bPgrIdComplete = True
-                                If CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow" + (Int(namesubstring) - 1).ToString & _
+                                If CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow3" & _
                                              "Col" + colsubstring), TextBox).Text <> "" Then
                                     bGrpIdComplete = True
                                 End If
                             Case "17" ' Pager ID 14
                                 Groups(colsubstring - 1, 21) = txt.Text
                                 bPgrIdComplete = True
-                                If CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow" + (Int(namesubstring) - 1).ToString & _
+                                If CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow3" & _
                                              "Col" + colsubstring), TextBox).Text <> "" Then
                                     bGrpIdComplete = True
                                 End If
                             Case "18" ' Pager ID 15
                                 Groups(colsubstring - 1, 22) = txt.Text
                                 bPgrIdComplete = True
-                                If CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow" + (Int(namesubstring) - 1).ToString & _
+                                If CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow3" & _
                                              "Col" + colsubstring), TextBox).Text <> "" Then
                                     bGrpIdComplete = True
                                 End If
                         End Select
                     End If
+                ElseIf txt.Text = "" And namesubstring <> "1" Then
+                    ' An emptied Group ID or Pager ID stores the "0000" empty marker. Rows 4 to 18
+                    ' hold fields 8 to 22.
+                    Groups(colsubstring - 1, If(namesubstring = "3", 0, CInt(namesubstring) + 4)) = "0000"
                 ElseIf namesubstring <> "1" Then
                     SuppressTextBoxUpdate(namesubstring, colsubstring, sender)
                 Else
