@@ -54,7 +54,7 @@ Class MainWindow
     ''' </summary>
     Public stoptime As New Timers.Timer With {.Interval = 32, .AutoReset = True, .Enabled = False}
     ''' <summary>
-    ''' Counts ticks since the last Serial_Reboot. It is reset to 0 only when it reaches 50.
+    ''' Counts ticks since the last Serial_Reboot. It is reset to 0 only when it has reached 50.
     ''' </summary>
     Private barcheck As Integer = 0
     Public Test_Function_Code As Char = "D"
@@ -508,6 +508,8 @@ Please try a different port", vbOKOnly + vbCritical, "COM Port in Use")
             End If
         Else
             If Current_Port IsNot Nothing AndAlso Current_Port.IsOpen Then
+                ' Serial_Reboot closes only the socket in network mode, so the port is closed here.
+                Current_Port.Close()
                 Serial_Reboot()
                 StatusBar_Panel_2.Text = Current_Port.PortName & " Closed"
             End If
@@ -557,7 +559,7 @@ Please try a different port", vbOKOnly + vbCritical, "COM Port in Use")
                                             ' About 1.6 s after Serial_Reboot, the controls it
                                             ' disabled are enabled again. The timer is stopped, so
                                             ' the next Serial_Reboot starts counting from zero.
-                                            If barcheck = 50 Then
+                                            If barcheck >= 50 Then
                                                 mnuPort_Open_Close.Header = "Open Port"
                                                 Update_COM_Port()
                                                 TheStuff.IsEnabled = True
@@ -662,12 +664,12 @@ Please try a different port", vbOKOnly + vbCritical, "COM Port in Use")
                                 Current_Socket.Send(TAP_Msg_Bytes)
                                 ' Receive blocks for up to the 500 ms ReceiveTimeout set on the
                                 ' socket.
-                                Current_Socket.Receive(recvBuffer)
-                                Dim Response As String = System.Text.Encoding.ASCII.GetString(recvBuffer)
+                                Dim Received As Integer = Current_Socket.Receive(recvBuffer)
+                                Dim Response As String = System.Text.Encoding.ASCII.GetString(recvBuffer, 0, Received)
 
                                 Dim printString As String
-                                ' The whole buffer is searched for ASCII ACK (6), RS (30) and NAK
-                                ' (21), in that order. A reply holding both ACK and NAK is
+                                ' The bytes just received are searched for ASCII ACK (6), RS (30)
+                                ' and NAK (21), in that order. A reply holding both ACK and NAK is
                                 ' reported as delivered.
                                 If Response.Contains(Chr(6)) Then
                                     printString = "TAP message: " + Chr(34) + tbPager_Message.Text + Chr(34) +
@@ -688,9 +690,9 @@ Please try a different port", vbOKOnly + vbCritical, "COM Port in Use")
                     End If
                 End If
 
-            Catch ex As TimeoutException
+            Catch ex As Exception When TypeOf ex Is TimeoutException Or TypeOf ex Is SocketException
                 ' The cursor is reset here because the serial path skips its own reset when the
-                ' write or read times out.
+                ' write or read times out. The network path's timeout is a SocketException.
                 MsgBox("The connection has timed out." & vbNewLine &
                        "Check your connection and try again.")
                 Me.Cursor = Cursors.Arrow

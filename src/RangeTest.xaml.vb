@@ -70,6 +70,10 @@ Partial Public Class RangeTest
                                              ' The interval text must convert with CInt.
                                              Time_Buffer = CInt(tbTime_Interval.Text)
 
+                                             ' Advanced before the title and the send, so each
+                                             ' tick's page gets a new number.
+                                             Msg_Buffer += 1
+
                                              Dim tMsg As String =
                                                  tbBase_Message.Text _
                                                  & Msg_Buffer.ToString
@@ -80,9 +84,6 @@ Partial Public Class RangeTest
                                                  & (Msg_Buffer + 1).ToString _
                                                  & ")"
 
-                                             ' Advanced before sending, so each tick's page gets a
-                                             ' new number.
-                                             Msg_Buffer += 1
                                              SendMsg(Msg_Buffer)
                                          End If
                                      End Sub))
@@ -174,8 +175,9 @@ Partial Public Class RangeTest
                 End If
             End If
 
-            TestWindow.lbPort_Log.ScrollIntoView(TestWindow.lbPort_Log.Items.Item(0))
-        Catch ex As TimeoutException
+            If TestWindow.lbPort_Log.Items.Count > 0 Then TestWindow.lbPort_Log.ScrollIntoView(TestWindow.lbPort_Log.Items.Item(0))
+        Catch ex As Exception When TypeOf ex Is TimeoutException Or TypeOf ex Is Net.Sockets.SocketException
+            ' The network path's timeout is a SocketException.
             MsgBox("The serial connection has timed out." & vbCrLf & "Check your connection and try again.")
 
             Msg_Buffer = 1
