@@ -151,9 +151,10 @@ Module Serial_Comms
                 OutTAP = "ERROR - Checksum rejected by paging system: discarding msg."
             Else
                 Dim Item As String = RXstring
-                ' An "ID=" prompt causes the whole block to be sent again.
+                ' An "ID=" prompt causes the whole block to be sent again, and the resend's
+                ' outcome is returned.
                 If RXstring.Contains("ID=") Then
-                    OutTAP(ID, Msg)
+                    Return OutTAP(ID, Msg)
                 ElseIf RXstring = "" Then
                     RXstring = RXstring + Current_Port.ReadTo(Chr(13))
                     If RXstring.Contains(Chr(6)) Then
