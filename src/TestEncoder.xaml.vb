@@ -184,7 +184,8 @@ Partial Public Class TestEncoder
             ElseIf CProtocol = "SNPP" Then
                 lbPort_Log.Items.Add(OutSNPP(tbPager_ID.Text, tbPager_Message.Text))
             End If
-            lbPort_Log.ScrollIntoView(lbPort_Log.Items(0))
+            ' The newest entry is scrolled into view: the first for TAP and PET, else the last.
+            If lbPort_Log.Items.Count > 0 Then lbPort_Log.ScrollIntoView(lbPort_Log.Items(If(CProtocol = "TAP" Or CProtocol = "PET", 0, lbPort_Log.Items.Count - 1)))
         Catch ex As TimeoutException
             MsgBox("The serial connection has timed out." & vbCrLf & "Check your connection and try again.")
         End Try

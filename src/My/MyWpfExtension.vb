@@ -92,10 +92,14 @@ Namespace My
                     Else
                         s_WindowBeingCreated = New System.Collections.Hashtable()
                     End If
-                    ' The type is marked before New T() runs so that re-entry from the constructor
+                    ' The type is marked while New T() runs so that re-entry from the constructor
                     ' is caught above.
                     s_WindowBeingCreated.Add(GetType(T), Nothing)
-                    Return New T()
+                    Try
+                        Return New T()
+                    Finally
+                        s_WindowBeingCreated.Remove(GetType(T))
+                    End Try
                 Else
                     Return instance
                 End If
