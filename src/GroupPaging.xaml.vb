@@ -23,9 +23,6 @@ Public Class GroupPaging
     Dim cCol As Integer = 0
 
     Private Sub Grid_MouseDown_Border(sender As Object, e As MouseButtonEventArgs)
-        ' CType on an array does not copy it, so writes through this local reach
-        ' Global_Variables.Groups.
-        Dim Groups(,) As String = CType(Global_Variables.Groups, String(,))
         Dim Row As Integer = Grid.GetRow(sender)
         Dim Col As Integer = Grid.GetColumn(sender)
         cCol = Col
@@ -128,8 +125,6 @@ Public Class GroupPaging
         Dim b19 As Border = CType(LogicalTreeHelper.FindLogicalNode(grd, "Row19Col" & Col.ToString),
                                   Windows.Controls.Border)
         Dim combo20 As ComboBox = CType(LogicalTreeHelper.FindLogicalNode(grd, "CRow20Col" & Col.ToString), ComboBox)
-        Dim row20Border As Border = CType(LogicalTreeHelper.FindLogicalNode(grd, "Row20Col" & Col.ToString), Windows.Controls.Border)
-        Dim Groups(,) As String = CType(Global_Variables.Groups, String(,))
         ' Marked as edited even if the confirmation below is cancelled.
         bGrpEdited = True
         If Row = 2 Then
@@ -424,10 +419,9 @@ Public Class GroupPaging
     End Sub
 
     Private Sub Window_Loaded(sender As Object, e As RoutedEventArgs)
-        WindowList.Add(CType(Me, Window))
+        WindowList.Add(Me)
 
         Me.SizeToContent = Windows.SizeToContent.WidthAndHeight
-        Dim element As FrameworkElement = New FrameworkElement
         ' Child 0 of the outer StackPanel is the Grid declared in the XAML, so cells are added to
         ' the same panel that the Grid field refers to elsewhere.
         Dim ThisGrid As Grid = CType(VisualTreeHelper.GetChild(CType(CType(sender, GroupPaging).Content, StackPanel), 0), Grid)
@@ -589,11 +583,8 @@ Public Class GroupPaging
         Dim cb As ComboBox = CType(source, ComboBox)
         ' Find out which element was sender based on its name.
         Dim elementName As String = source.Name
-        Dim namesubstring As String
-        ' Example: "CRow12Col3" has "Col" at index 6, giving row "12" and column "3". Column 3
-        ' maps to group index 2 through the implicit string-to-number conversion in
-        ' Groups(colsubstring - 1, ...).
-        namesubstring = elementName.Substring(4, elementName.IndexOf("Col") - 4)      'Row number
+        ' Example: "CRow12Col3" gives column "3", which maps to group index 2 through the implicit
+        ' string-to-number conversion in Groups(colsubstring - 1, ...).
         Dim colsubstring As String
         colsubstring = elementName.Substring(elementName.IndexOf("Col") + 3)    'Col number
         Groups(colsubstring - 1, 7) = CStr(cb.SelectedItem)
@@ -609,7 +600,6 @@ Public Class GroupPaging
         namesubstring = elementName.Substring(4, elementName.IndexOf("Col") - 4)      'Row number
         Dim colsubstring As String
         colsubstring = elementName.Substring(elementName.IndexOf("Col") + 3)    'Col number
-        Dim Groups(,) As String = CType(Global_Variables.Groups, String(,))
         Dim bGrpIdComplete = False, bPgrIdComplete = False
         ' Only an active group, with field 1 set to "1", stores typed text. Edits in an inactive
         ' column are neither saved nor cleared.
@@ -772,7 +762,6 @@ Public Class GroupPaging
     Private Sub SuppressTextBoxUpdate(ByVal Row As String, ByVal Col As String, ByVal sender As Object)
         Dim grd As Grid = CType(sender, Grid)
         Dim txt As TextBox = CType(LogicalTreeHelper.FindLogicalNode(grd, "CRow" & Row & "Col" & Col), TextBox)
-        Dim bdr As Border = CType(LogicalTreeHelper.FindLogicalNode(grd, "Row" & Row & "Col" & Col), Windows.Controls.Border)
         Dim Result As String = ""
         Dim MaxLen As Integer = 4
         bGrpEdited = True
@@ -823,14 +812,12 @@ Public Class GroupPaging
     ''' </summary>
     Public Sub UpdatePagerGroups()
         Dim i, j As Integer
-        Dim Groups(,) As String = CType(Global_Variables.Groups, String(,))
         Mouse.OverrideCursor = Cursors.Wait
         For i = 0 To 9
             If Groups(i, 28) = "YES" And Groups(i, 1) = "1" Then 'Group is complete and active
                 ' "0000" marks an unset Group ID, so the box is left blank.
                 If Groups(i, 0) <> "0000" Then
                     Dim txt3 As TextBox = CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow3Col" & (i + 1).ToString), TextBox)
-                    Dim b3 As Border = CType(LogicalTreeHelper.FindLogicalNode(Grid, "Row3Col" & (i + 1).ToString), Windows.Controls.Border)
                     txt3.Text = Groups(i, 0)
                     txt3.Visibility = Windows.Visibility.Visible
                 End If
@@ -839,7 +826,6 @@ Public Class GroupPaging
                 ' field 8 maps to row 4.
                 For j = 8 To 22
                     Dim txt As TextBox = CType(LogicalTreeHelper.FindLogicalNode(Grid, "CRow" & (j - 4).ToString & "Col" & (i + 1).ToString), TextBox)
-                    Dim b As Border = CType(LogicalTreeHelper.FindLogicalNode(Grid, "Row" & (j - 4).ToString & "Col" & (i + 1).ToString), Windows.Controls.Border)
                     txt.Visibility = Windows.Visibility.Visible
                     If Groups(i, j) <> "0000" Then
                         txt.Text = Groups(i, j)

@@ -637,14 +637,11 @@ Please try a different port", vbOKOnly + vbCritical, "COM Port in Use")
         Log_Activity = False
     End Sub
 
-    Private Async Sub BSend_Message_Click(sender As Object, e As RoutedEventArgs)
+    Private Sub BSend_Message_Click(sender As Object, e As RoutedEventArgs)
         ' Sends whatever is in the tbPager_Message text box.
         If tbPager_Message.Text.Length > 0 And tbPager_ID.Text.Length > 0 Then ' The function will not run if that data does not exist 
             Try
-                ' ValidatePIN returns a Boolean that becomes the string "True" or "False" here.
-                ' The If converts it back.
-                Dim idValidator As String = ValidatePIN()
-                If idValidator Then
+                If ValidatePIN() Then
                     ' Because of Option Compare Text, "tap" and "pet" also pass this test.
                     If CProtocol = "TAP" Or CProtocol = "PET" Then
                         If bCOM_Selected Then
@@ -679,8 +676,7 @@ Please try a different port", vbOKOnly + vbCritical, "COM Port in Use")
                                 ElseIf Response.Contains(Chr(21)) Then
                                     printString = "ERROR - Checksum rejected by paging system: discarding msg."
                                 Else
-                                    Dim edgeString As String = Response
-                                    printString = "Edge Case: " + edgeString
+                                    printString = "Edge Case: " + Response
                                 End If
 
                                 lbPort_Log.Items.Insert(0, printString)

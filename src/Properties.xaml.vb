@@ -139,7 +139,6 @@ Partial Public Class Properties
         Array.Sort(COM_PORTS)
 
         Dim FoundIt As Boolean = False
-        Dim x As Int32
         Dim ThisCOMItem As ComboBoxItem
 
         For Each PName As String In COM_PORTS
@@ -163,10 +162,6 @@ Partial Public Class Properties
 
         If COM_PORTS.Length = 0 Then
             cbCOM_Port.Items.Clear()
-            Exit Sub
-        Else
-            x = COM_PORTS.Length
-            x = cbCOM_Port.Items.Count
         End If
     End Sub
 End Class

@@ -74,10 +74,6 @@ Partial Public Class RangeTest
                                              ' tick's page gets a new number.
                                              Msg_Buffer += 1
 
-                                             Dim tMsg As String =
-                                                 tbBase_Message.Text _
-                                                 & Msg_Buffer.ToString
-
                                              Me.Title =
                                                  Time_Buffer.ToString _
                                                  & " sec. before next message (" _
@@ -96,10 +92,6 @@ Partial Public Class RangeTest
 
             Time_Buffer = CInt(tbTime_Interval.Text)
             Second_Interval.Start()
-
-            Dim tMsg As String =
-                tbBase_Message.Text _
-                & Msg_Buffer.ToString
 
             Me.Title =
                 Time_Buffer.ToString _

@@ -74,7 +74,6 @@ Module Serial_Comms
     Public Function GetVersion(ByVal RXString) As String
         Dim iLast As Integer = 0
         Dim iFirst As Integer = 0
-        Dim iPos As Integer = 0
         Dim sVersion As String = ""
         iFirst = InStr(1, RXString, "Encoder", vbTextCompare)
         ' The search starts 7 characters after "Encoder", which skips the word itself. Text
@@ -86,7 +85,6 @@ Module Serial_Comms
         If iLast > 0 Then
             sVersion = Mid(sVersion, 1, iLast - 1)
         End If
-        iPos = InStr(1, sVersion, ".", vbTextCompare)
         ' If E, S or j appears anywhere, only the last character is cut off before CDbl.
         If InStr(sVersion, "E", vbTextCompare) > 0 Or InStr(sVersion, "S", vbTextCompare) > 0 Or InStr(sVersion, "j", vbTextCompare) > 0 Then
             iVersion = CDbl(sVersion.Substring(0, sVersion.Length - 1))
@@ -105,10 +103,7 @@ Module Serial_Comms
     End Function
 
     Public Function GetPort(ByVal RXString) As Integer
-        Dim i As Integer
-        Dim iLast As Integer = 0
         Dim iFirst As Integer = 0
-        Dim iPos As Integer = 0
         Dim sSrvPort As String = ""
         iFirst = InStr(1, RXString, "Port", vbTextCompare)
         ' Reads the single character 5 places after the start of "Port", just past "Port ". Only
@@ -119,7 +114,6 @@ Module Serial_Comms
         Else
             GetPort = 1
         End If
-        GetPort = GetPort
     End Function
 
     Public Function OutTAP(ByVal ID As String, ByVal Msg As String)
@@ -138,8 +132,7 @@ Module Serial_Comms
             ElseIf RXstring.Contains(Chr(21)) Then
                 OutTAP = "ERROR - Checksum rejected by paging system: discarding msg."
             Else
-                Dim Item As String = RXstring
-                OutTAP = "Edge Case: " + Item
+                OutTAP = "Edge Case: " + RXstring
             End If
         Else
             RXstring = RXstring + Current_Port.ReadTo(Chr(13))
@@ -150,7 +143,6 @@ Module Serial_Comms
             ElseIf RXstring.Contains(Chr(21)) Then
                 OutTAP = "ERROR - Checksum rejected by paging system: discarding msg."
             Else
-                Dim Item As String = RXstring
                 ' An "ID=" prompt causes the whole block to be sent again, and the resend's
                 ' outcome is returned.
                 If RXstring.Contains("ID=") Then
@@ -168,7 +160,7 @@ Module Serial_Comms
                         Exit Function
                     End If
                 Else
-                    OutTAP = "Edge Case: " + Item
+                    OutTAP = "Edge Case: " + RXstring
                     Exit Function
                 End If
                 OutTAP = "Edge Case"

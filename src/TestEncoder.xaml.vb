@@ -164,9 +164,7 @@ Partial Public Class TestEncoder
 
     Private Sub BSend_Message_Click(sender As Object, e As RoutedEventArgs)
         Try
-            ' ValidatePIN is untyped, so its Boolean comes back as Object and is turned back into
-            ' a Boolean here.
-            If Not CBool(CStr(ValidatePIN())) Then
+            If Not ValidatePIN() Then
                 Exit Sub
             End If
             ' TAP and PET results go at the top of the log. Every other protocol appends to the
