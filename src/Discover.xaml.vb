@@ -11,7 +11,7 @@ Imports System.Windows.Threading
 Partial Public Class Discover
     Private ReadOnly publisher As New UdpClient(30303)
     Private Broadcast_Timer As DispatcherTimer
-    Private Read_Timer As BackgroundWorker
+    Private Read_Worker As BackgroundWorker
     Private ReadOnly UDP_Client_List As New ArrayList
     Private listindex As Integer = 0
 
@@ -19,7 +19,7 @@ Partial Public Class Discover
         Me.IP.Binding = New Binding("Number")
         Me.DeviceType.Binding = New Binding("Message")
 
-        Read_Timer = New BackgroundWorker With {
+        Read_Worker = New BackgroundWorker With {
             .WorkerReportsProgress = False,
             .WorkerSupportsCancellation = True
         }
@@ -39,7 +39,7 @@ Partial Public Class Discover
         Next
 
         AddHandler Me.Broadcast_Timer.Tick, AddressOf Broadcast_Tick
-        AddHandler Me.Read_Timer.DoWork, AddressOf Read_DoWork
+        AddHandler Me.Read_Worker.DoWork, AddressOf Read_DoWork
 
         Global_Variables.WindowList.Add(Me)
     End Sub
@@ -48,27 +48,27 @@ Partial Public Class Discover
         Dim ipe As New IPEndPoint(IPAddress.Any, 0)
         Dim IP_Exists As Boolean = False
         Dim Device_Type As String
-        Dim Str1, Output_String As String
+        Dim Reply_String, Output_String As String
         Dim iLen As Integer
         Dim index As Integer
 
-        While Not Read_Timer.CancellationPending
+        While Not Read_Worker.CancellationPending
             Try
                 ' Receive waits up to a second on the current client and overwrites ipe with the
                 ' sender. Any failure, including that timeout and a short reply that makes Right$
                 ' throw, is swallowed and reading resumes on the client listindex names then.
-                Str1 = System.Text.Encoding.ASCII.GetString(UDP_Client_List(listindex).Receive(ipe))
-                Str1 = GetPrintString(Str1)
-                index = InStr(Str1, "<CR><LF>")
+                Reply_String = System.Text.Encoding.ASCII.GetString(UDP_Client_List(listindex).Receive(ipe))
+                Reply_String = GetPrintString(Reply_String)
+                index = InStr(Reply_String, "<CR><LF>")
                 If index > 0 Then
-                    iLen = Len(Str1)
-                    index = InStr(Str1, "<CR><LF>")
+                    iLen = Len(Reply_String)
+                    index = InStr(Reply_String, "<CR><LF>")
                     ' The marker is 8 characters long. With it at position 5 in a 30-character
                     ' string, this keeps the last 17, dropping the marker and one more character.
-                    Str1 = Right$(Str1, iLen - (index + 8))
-                    iLen = Len(Str1)
-                    index = InStr(Str1, "<CR><LF>")
-                    Device_Type = Right$(Str1, iLen - (index + 7))
+                    Reply_String = Right$(Reply_String, iLen - (index + 8))
+                    iLen = Len(Reply_String)
+                    index = InStr(Reply_String, "<CR><LF>")
+                    Device_Type = Right$(Reply_String, iLen - (index + 7))
                     ' Option Compare Text makes this equality and the InStr checks
                     ' case-insensitive. Types matching none of them are listed as received.
                     If Device_Type = "SPS5V9E Paging Encoder" Then
@@ -111,14 +111,14 @@ Partial Public Class Discover
             End Try
         End While
 
-        If Read_Timer.CancellationPending = True Then
+        If Read_Worker.CancellationPending = True Then
             e.Cancel = True
         End If
     End Sub
     Private Sub Broadcast_Tick(sender As Object, e As EventArgs)
         ' Each tick sends from the next local client. With three interfaces, each broadcasts every
         ' 3 seconds.
-        If Read_Timer.IsBusy Then
+        If Read_Worker.IsBusy Then
             Dim receiver As New IPEndPoint(IPAddress.Parse("255.255.255.255"), 30303)
             Dim requestData As Byte() = Encoding.ASCII.GetBytes("Discovery: Who is out there?")
             UDP_Client_List(listindex).Send(requestData, requestData.Length, receiver)
@@ -133,8 +133,8 @@ Partial Public Class Discover
 
     Private Sub BDiscover_Click(sender As System.Object, e As System.Windows.RoutedEventArgs)
         ' RunWorkerAsync throws while the worker is busy.
-        If Read_Timer.IsBusy = False Then
-            Me.Read_Timer.RunWorkerAsync()
+        If Read_Worker.IsBusy = False Then
+            Me.Read_Worker.RunWorkerAsync()
         End If
     End Sub
 
@@ -144,7 +144,7 @@ Partial Public Class Discover
         clicked_msg = DirectCast(DirectCast(sender, System.Windows.Controls.TextBlock).DataContext, Canned_Msg)
 
         'Cancel the Look at Devices
-        Me.Read_Timer.CancelAsync()
+        Me.Read_Worker.CancelAsync()
 
         ' On .NET Framework, Process.Start shell-executes the URL, which opens the default
         ' browser.
@@ -153,7 +153,7 @@ Partial Public Class Discover
 
     Private Sub BExit_Click(sender As System.Object, e As System.Windows.RoutedEventArgs)
         'Cancel the Look at Devices
-        Me.Read_Timer.CancelAsync()
+        Me.Read_Worker.CancelAsync()
 
         'Reset the Datagrid
         Me.dgDiscover.Items.Clear()

@@ -881,13 +881,13 @@ Public Class GroupPaging
                     ' Only families with field 0 set to "1" and field 9 set to "YES" are checked.
                     ' Option Compare Text makes these string tests case-insensitive.
                     If Families(famIndex, 9) = "YES" And Families(famIndex, 0) = "1" Then   'Check if in a Pager Group
-                        Dim PagerFamily As Integer = CInt(Families(famIndex, 6))
+                        Dim SmallestId As Integer = CInt(Families(famIndex, 6))
                         ' Field 6 is the first ID and field 5 the count. Example: first 200, count
                         ' 10 covers IDs 200 to 209 inclusive.
-                        Dim LargestId As Integer = PagerFamily + CInt(Families(famIndex, 5)) - 1
+                        Dim LargestId As Integer = SmallestId + CInt(Families(famIndex, 5)) - 1
                         ' A Group ID inside any family range is rejected, marked Cyan, and
                         ' checking stops at this first conflict.
-                        If PagerGroup >= PagerFamily And PagerGroup <= LargestId Then
+                        If PagerGroup >= SmallestId And PagerGroup <= LargestId Then
                             '
                             ' Pager Group matches group ID
                             '
@@ -921,9 +921,9 @@ Public Class GroupPaging
                         '
                         For famIndex = 0 To 49
                             If Families(famIndex, 9) = "YES" And Families(famIndex, 0) = "1" Then   'Check if in a Pager Group
-                                Dim PagerFamily As Integer = CInt(Families(famIndex, 6))
-                                Dim LargestId As Integer = PagerFamily + CInt(Families(famIndex, 5)) - 1
-                                If PagerItem >= PagerFamily And PagerItem <= LargestId Then
+                                Dim SmallestId As Integer = CInt(Families(famIndex, 6))
+                                Dim LargestId As Integer = SmallestId + CInt(Families(famIndex, 5)) - 1
+                                If PagerItem >= SmallestId And PagerItem <= LargestId Then
                                     ' A covering family ends the search with isMatch False, and
                                     ' each non-covering active family sets it True. An ID is
                                     ' flagged only when at least one active family exists and none

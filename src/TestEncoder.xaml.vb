@@ -215,8 +215,8 @@ Partial Public Class TestEncoder
                     ' start 100 with 5 capcodes covers 100 to 104. A count of 0 covers nothing.
                     Dim iCapcodes As Integer = Families(i, 5)
                     Dim iStart As Integer = Families(i, 6)
-                    Dim iTransmitters As Integer = iStart + iCapcodes - 1
-                    For j = iStart To iTransmitters
+                    Dim iEnd As Integer = iStart + iCapcodes - 1
+                    For j = iStart To iEnd
                         If j = CInt(Temp_ID) Then
                             Return True
                         End If

@@ -186,7 +186,7 @@ Partial Public Class Tune
         Dim AttOld As String = ""
         Dim AttCloser As String = ""
         Dim AttFinal As String = ""
-        Dim I2 As String
+        Dim GainText As String
         Dim i As Integer
 
         ' Nothing comes from the mouse handler and skips the key filter. Otherwise only PageUp,
@@ -195,19 +195,19 @@ Partial Public Class Tune
         If e Is Nothing OrElse (e.Key >= Key.PageUp And e.Key <= Key.Down) Then
 
             ' Rounds the gain to one decimal. CDbl throws if tbGain is empty or not numeric.
-            I2 = Format(CDbl(tbGain.Text), "#.#")
+            GainText = Format(CDbl(tbGain.Text), "#.#")
 
             ' Pads the bare forms Format can return, e.g. "" for zero to "0.0", "-.5" to "-0.5", ".5"
             ' to "0.5" and "3." to "3.0".
-            If I2 = "." Or I2 = "" Then
-                I2 = "0.0"
-            ElseIf Strings.Left(I2, 2) = "-." Then
-                I2 = Mid(I2, 2, Len(I2) - 1)
-                I2 = "-0" & I2
-            ElseIf Strings.Left(I2, 1) = "." Then
-                I2 = "0" & I2
-            ElseIf Right(I2, 1) = "." Then
-                I2 = I2 & "0"
+            If GainText = "." Or GainText = "" Then
+                GainText = "0.0"
+            ElseIf Strings.Left(GainText, 2) = "-." Then
+                GainText = Mid(GainText, 2, Len(GainText) - 1)
+                GainText = "-0" & GainText
+            ElseIf Strings.Left(GainText, 1) = "." Then
+                GainText = "0" & GainText
+            ElseIf Right(GainText, 1) = "." Then
+                GainText = GainText & "0"
             End If
 
             For i = 0 To 39
@@ -215,7 +215,7 @@ Partial Public Class Tune
                 ' Finds the first threshold above the negated gain, while AttOld and AttCloser
                 ' keep the row before it. Example: gain -10 stops at row 16 (11.5 > 10), giving
                 ' coarse 15 and threshold 9.5.
-                If CDec(Attenuation(i, 0)) > CDec(-CDbl(I2)) Then
+                If CDec(Attenuation(i, 0)) > CDec(-CDbl(GainText)) Then
 
                     AttFinal = AttOld
 
@@ -234,7 +234,7 @@ Partial Public Class Tune
 
             ' The fine setting is the remainder in tenths: -(-10 + 9.5) * 10 = 5. Both parts have
             ' one decimal, so the product is already whole before rounding.
-            Dim AttCalc As Decimal = Math.Round(-(CDec(I2) + CDec(AttCloser)) * 10, 0)
+            Dim AttCalc As Decimal = Math.Round(-(CDec(GainText) + CDec(AttCloser)) * 10, 0)
 
             My.Settings.Mod_AttenuationF = CStr(AttCalc)
             My.Settings.Mod_AttenuationC = AttFinal
