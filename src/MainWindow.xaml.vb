@@ -569,7 +569,6 @@ Please try a different port", vbOKOnly + vbCritical, "COM Port in Use")
                                                 Me.Cursor = Cursors.Arrow
                                                 miRangeTest.IsEnabled = False
                                             End If
-                                            Return
                                         End Sub))
     End Sub
 

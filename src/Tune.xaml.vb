@@ -56,124 +56,84 @@ Partial Public Class Tune
             Select Case i
                 Case 0
                     Attenuation(i, 0) = CStr(CDec("-6.0"))
-                    Exit Select
                 Case 1
                     Attenuation(i, 0) = CStr(CDec("-5.5"))
-                    Exit Select
                 Case 2
                     Attenuation(i, 0) = CStr(CDec("-5.0"))
-                    Exit Select
                 Case 3
                     Attenuation(i, 0) = CStr(CDec("-4.5"))
-                    Exit Select
                 Case 4
                     Attenuation(i, 0) = CStr(CDec("-4.0"))
-                    Exit Select
                 Case 5
                     Attenuation(i, 0) = CStr(CDec("-3.5"))
-                    Exit Select
                 Case 6
                     Attenuation(i, 0) = CStr(CDec("-3.0"))
-                    Exit Select
                 Case 7
                     Attenuation(i, 0) = CStr(CDec("-2.5"))
-                    Exit Select
                 Case 8
                     Attenuation(i, 0) = CStr(CDec("-1.5"))
-                    Exit Select
                 Case 9
                     Attenuation(i, 0) = CStr(CDec("-0.5"))
-                    Exit Select
                 Case 10
                     Attenuation(i, 0) = CStr(CDec("0.5"))
-                    Exit Select
                 Case 11
                     Attenuation(i, 0) = CStr(CDec("1.5"))
-                    Exit Select
                 Case 12
                     Attenuation(i, 0) = CStr(CDec("3.5"))
-                    Exit Select
                 Case 13
                     Attenuation(i, 0) = CStr(CDec("5.5"))
-                    Exit Select
                 Case 14
                     Attenuation(i, 0) = CStr(CDec("7.5"))
-                    Exit Select
                 Case 15
                     Attenuation(i, 0) = CStr(CDec("9.5"))
-                    Exit Select
                 Case 16
                     Attenuation(i, 0) = CStr(CDec("11.5"))
-                    Exit Select
                 Case 17
                     Attenuation(i, 0) = CStr(CDec("13.5"))
-                    Exit Select
                 Case 18
                     Attenuation(i, 0) = CStr(CDec("15.5"))
-                    Exit Select
                 Case 19
                     Attenuation(i, 0) = CStr(CDec("17.5"))
-                    Exit Select
                 Case 20
                     Attenuation(i, 0) = CStr(CDec("19.5"))
-                    Exit Select
                 Case 21
                     Attenuation(i, 0) = CStr(CDec("21.5"))
-                    Exit Select
                 Case 22
                     Attenuation(i, 0) = CStr(CDec("23.5"))
-                    Exit Select
                 Case 23
                     Attenuation(i, 0) = CStr(CDec("25.5"))
-                    Exit Select
                 Case 24
                     Attenuation(i, 0) = CStr(CDec("27.5"))
-                    Exit Select
                 Case 25
                     Attenuation(i, 0) = CStr(CDec("29.5"))
-                    Exit Select
                 Case 26
                     Attenuation(i, 0) = CStr(CDec("31.5"))
-                    Exit Select
                 Case 27
                     Attenuation(i, 0) = CStr(CDec("33.5"))
-                    Exit Select
                 Case 28
                     Attenuation(i, 0) = CStr(CDec("35.5"))
-                    Exit Select
                 Case 29
                     Attenuation(i, 0) = CStr(CDec("37.5"))
-                    Exit Select
                 Case 30
                     Attenuation(i, 0) = CStr(CDec("39.5"))
-                    Exit Select
                 Case 31
                     Attenuation(i, 0) = CStr(CDec("41.5"))
-                    Exit Select
                 Case 32
                     Attenuation(i, 0) = CStr(CDec("45.5"))
-                    Exit Select
                 Case 33
                     Attenuation(i, 0) = CStr(CDec("49.5"))
-                    Exit Select
                 Case 34
                     Attenuation(i, 0) = CStr(CDec("53.5"))
-                    Exit Select
                 Case 35
                     Attenuation(i, 0) = CStr(CDec("57.5"))
-                    Exit Select
                 Case 36
                     Attenuation(i, 0) = CStr(CDec("61.5"))
-                    Exit Select
                 Case 37
                     Attenuation(i, 0) = CStr(CDec("65.5"))
-                    Exit Select
                 Case 38
                     Attenuation(i, 0) = CStr(CDec("69.5"))
-                    Exit Select
                 Case 39
                     Attenuation(i, 0) = CStr(CDec("73.5"))
-                    Exit Select
             End Select
 
             Attenuation(i, 1) = CStr(i)
